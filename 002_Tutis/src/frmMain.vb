@@ -396,7 +396,7 @@ ErrorHandler:
         For j = 1 To a.FileCount
             SharedGlobals.WriteToLog("CheckDuplicateEliminators", "Checking " & a.FileName(j))
             i = 22
-            section = a.FileName(j).Substring(Len(a.FileName(j)) - 4)
+            section = a.FileName(j).Substring(0, Len(a.FileName(j)) - 4)
             i = 24
             t = ReadContents(My.Application.Info.DirectoryPath & "\" & a.FileName(j))
             i = 26
