@@ -100,6 +100,85 @@ ErrHandler:
         End If
     End Function
 
+    ''' <summary>
+    ''' The fax fields of a contact that both methods hide and show.
+    ''' </summary>
+    Private ReadOnly m_faxFields As String() = {"BusinessFaxNumber", "HomeFaxNumber", "OtherFaxNumber"}
+
+    ''' <summary>
+    ''' Hiding puts faxLabel in front of each non-empty fax number that does not already start with
+    ''' it; showing takes it off again. Returns how many numbers changed.
+    ''' </summary>
+    Private Function ShowHideFaxOneContactMethodPrefix(ByRef olContactItem As Outlook.ContactItem, ByRef fShow As Boolean, ByRef faxLabel As String) As Integer
+        Dim changed As Integer
+        Dim field As String
+        Dim number As String
+        Dim newNumber As String
+
+        changed = 0
+        For Each field In m_faxFields
+            number = CallByName(olContactItem, field, CallType.Get)
+            newNumber = number
+            If fShow Then
+                If number.StartsWith(faxLabel) Then
+                    newNumber = number.Substring(Len(faxLabel))
+                End If
+            ElseIf number <> "" And Not number.StartsWith(faxLabel) Then
+                newNumber = faxLabel & number
+            End If
+
+            If newNumber <> number Then
+                CallByName(olContactItem, field, CallType.Let, newNumber)
+                changed = changed + 1
+            End If
+        Next
+
+        SaveChanged(olContactItem, fShow, changed, "HideFaxNumber.MethodPrefix")
+        Return changed
+    End Function
+
+    ''' <summary>
+    ''' Hiding keeps each non-empty fax number in GovernmentIDNumber under a name of its own
+    ''' ("HFN" and the field's name) and empties the field; showing puts each kept number back into
+    ''' its empty field. Returns how many numbers changed.
+    ''' </summary>
+    Private Function ShowHideFaxOneContactMethodHidden(ByRef olContactItem As Outlook.ContactItem, ByRef fShow As Boolean, ByRef faxLabel As String) As Integer
+        Dim changed As Integer
+        Dim field As String
+        Dim number As String
+        Dim kept As String
+
+        changed = 0
+        For Each field In m_faxFields
+            number = CallByName(olContactItem, field, CallType.Get)
+            If fShow Then
+                kept = ReadProp(olContactItem, "HFN" & field)
+                If number = "" And kept <> "" Then
+                    CallByName(olContactItem, field, CallType.Let, kept)
+                    changed = changed + 1
+                End If
+            ElseIf number <> "" Then
+                If WriteProp(olContactItem, "HFN" & field, number) Then
+                    CallByName(olContactItem, field, CallType.Let, "")
+                    changed = changed + 1
+                End If
+            End If
+        Next
+
+        SaveChanged(olContactItem, fShow, changed, "HideFaxNumber.MethodHidden")
+        Return changed
+    End Function
+
+    ''' <summary>
+    ''' Saves the contact when any fax number changed, and logs what was done.
+    ''' </summary>
+    Private Sub SaveChanged(ByRef olContactItem As Outlook.ContactItem, ByVal fShow As Boolean, ByVal changed As Integer, ByVal title As String)
+        If changed > 0 Then
+            olContactItem.Save()
+        End If
+        WriteToLog(IIf(fShow, "Showed ", "Hid ") & changed & " fax numbers of " & olContactItem.FullName, MsgBoxStyle.OkOnly, title)
+    End Sub
+
     Private Sub WriteToLog(ByRef msg As String, ByRef buttons As MsgBoxStyle, ByRef title As String)
         Dim log As CLog = New CLog
 
