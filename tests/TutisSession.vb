@@ -98,6 +98,7 @@ Public Class TutisSession
                  f.Close()
                  Return True
              End Function)
+        WaitFor(Function() Not FormsTitled(text).Contains(f))
     End Sub
 
     Public Shared Sub WaitFor(ByVal condition As Func(Of Boolean), Optional ByVal seconds As Integer = 20)
