@@ -10,19 +10,24 @@ Public Class UpdateServer
     Private ReadOnly m_server As Process
 
     Public Sub New()
-        Dim probe As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
-        Dim port As Integer
+        Dim port As Integer = FreePort()
 
         Directory.CreateDirectory(Folder)
-        probe.Start()
-        port = DirectCast(probe.LocalEndpoint, Net.IPEndPoint).Port
-        probe.Stop()
         m_server = Process.Start(New ProcessStartInfo("python3", "-m http.server " & port & " --bind 127.0.0.1 --directory " & Folder) With {.UseShellExecute = False, .RedirectStandardOutput = True, .RedirectStandardError = True})
         m_server.BeginOutputReadLine()
         m_server.BeginErrorReadLine()
         Url = "http://127.0.0.1:" & port & "/"
         TutisSession.WaitFor(Function() Net.NetworkInformation.IPGlobalProperties.GetIPGlobalProperties().GetActiveTcpListeners().Any(Function(e) e.Port = port))
     End Sub
+
+    ''' <summary>A port on 127.0.0.1 that nothing listens on.</summary>
+    Public Shared Function FreePort() As Integer
+        Dim probe As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
+
+        probe.Start()
+        FreePort = DirectCast(probe.LocalEndpoint, Net.IPEndPoint).Port
+        probe.Stop()
+    End Function
 
     Public Sub Publish(ByVal section As String, ByVal latestVersion As String)
         File.WriteAllText(Path.Combine(Folder, section & ".txt"), latestVersion & vbCrLf)
@@ -109,10 +114,7 @@ Public Class UpgradeTests
             tutis.Send("1Caller; 2.0.1; 2.0.1; Lost; Lost Module; 1.0")
             TutisSession.WaitFor(Function() tutis.Log().Contains("Could not check Lost for upgrades.  Reason: The setting UpgradeUrl is not set"))
 
-            Dim probe As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
-            probe.Start()
-            SaveSetting(TutisSession.AppTitle, "ElnetoSoftware", "UpgradeUrl", "http://127.0.0.1:" & DirectCast(probe.LocalEndpoint, Net.IPEndPoint).Port & "/")
-            probe.Stop()
+            SaveSetting(TutisSession.AppTitle, "ElnetoSoftware", "UpgradeUrl", "http://127.0.0.1:" & UpdateServer.FreePort() & "/")
             tutis.Send("2Caller; 2.0.1; 2.0.1; Lost; Lost Module; 1.0")
             tutis.CloseForm("IsUpgradeAvailable")
             tutis.CloseForm("IsUpgradeAvailable")
