@@ -42,4 +42,19 @@ Public Class HfnTests
         Assert.Equal(2, HFN.ShowHideFaxOneContact(contact, True, "NOFAX "))
         Assert.Equal({"555 0100", "", "555 0199"}, FaxNumbers(contact))
     End Sub
+
+    <Fact>
+    Public Sub HiddenMethodKeepsEachNumberUnderItsOwnName()
+        Dim contact As New ContactItem With {.FullName = "Ann Example", .GovernmentIDNumber = "ID 42<HFNOtherFaxNumber></HFNOtherFaxNumber>", .BusinessFaxNumber = "555 0100", .HomeFaxNumber = "555 0100", .OtherFaxNumber = "555 0199"}
+
+        ' An empty kept number is written over, and a new number replaces only its own.
+        CYSUtil.YSUtil_Initialize("HfnTests", "HfnTests Hidden")
+        Assert.Equal(3, HFN.ShowHideFaxOneContact(contact, False, "", "Hidden"))
+        Assert.Equal(3, HFN.ShowHideFaxOneContact(contact, True, "", "Hidden"))
+        Assert.Equal({"555 0100", "555 0100", "555 0199"}, FaxNumbers(contact))
+        contact.BusinessFaxNumber = "555 0111"
+        Assert.Equal(3, HFN.ShowHideFaxOneContact(contact, False, "", "Hidden"))
+        Assert.Equal(3, HFN.ShowHideFaxOneContact(contact, True, "", "Hidden"))
+        Assert.Equal({"555 0111", "555 0100", "555 0199"}, FaxNumbers(contact))
+    End Sub
 End Class

@@ -19,13 +19,13 @@ Partial Public Module HFN
         propValue = ""
         fullPropValues = olContactItem.GovernmentIDNumber
 
-        idx1 = InStr(1, fullPropValues, userPropertyName, vbTextCompare)
+        idx1 = InStr(1, fullPropValues, "<" + userPropertyName + ">", vbTextCompare)
 
         If idx1 <> 0 Then
             Dim tmp As Integer
             tmp = InStr(idx1 + 1, fullPropValues, ">", vbTextCompare)
             idx2 = InStr(tmp + 1, fullPropValues, "</", vbTextCompare)
-            ' For example, "<Tag>7</Tag>" with name "Tag" gives idx1=2, tmp=5, idx2=7, so Mid(f,
+            ' For example, "<Tag>7</Tag>" with name "Tag" gives idx1=1, tmp=5, idx2=7, so Mid(f,
             ' 6, 1) = "7".
             Dim s1 As String = Mid(fullPropValues, tmp + 1, idx2 - (tmp + 1))
             propValue = s1
@@ -54,15 +54,15 @@ Partial Public Module HFN
 
         fullPropValues = olContactItem.GovernmentIDNumber
 
-        idx1 = InStr(1, fullPropValues, userPropertyName, vbTextCompare)
+        idx1 = InStr(1, fullPropValues, "<" + userPropertyName + ">", vbTextCompare)
 
         If idx1 <> 0 Then
             Dim tmp As Integer
             tmp = InStr(idx1 + 1, fullPropValues, ">", vbTextCompare)
             idx2 = InStr(tmp + 1, fullPropValues, "</", vbTextCompare)
             s1 = Mid(fullPropValues, tmp + 1, idx2 - (tmp + 1))
-            ' Replace swaps every occurrence of the old value text anywhere in the field.
-            fullPropValuesX = Replace(fullPropValues, s1, userPropertyValue)
+            ' Only the old value s1 inside this tag is swapped, even where it is empty.
+            fullPropValuesX = Left(fullPropValues, tmp) + userPropertyValue + Mid(fullPropValues, tmp + 1 + Len(s1))
             fullPropValues = fullPropValuesX
         Else
             ' An absent name gets a new tag appended after whatever the field already holds.
