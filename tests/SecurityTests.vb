@@ -3,7 +3,7 @@
 ''' section, as the add-ins' installers and the first check do.
 ''' </summary>
 Public Class SecurityTests
-    Private Shared Sub SaveModule(ByVal section As String, ByVal addInId As Integer, ByVal trialStartedDaysAgo As Integer)
+    Friend Shared Sub SaveModule(ByVal section As String, ByVal addInId As Integer, ByVal trialStartedDaysAgo As Integer)
         SaveSetting(TutisSession.AppTitle, section, "AddInId", addInId)
         SaveSetting(TutisSession.AppTitle, section, "TrialStart", Today.AddDays(-trialStartedDaysAgo).ToString("yyyy-MM-dd"))
     End Sub

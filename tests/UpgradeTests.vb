@@ -127,8 +127,7 @@ Public Class UpgradeTests
 
     <Fact>
     Public Sub CommandFourChecksSecurityThenUpgrades()
-        SaveSetting(TutisSession.AppTitle, "Expired", "AddInId", 6)
-        SaveSetting(TutisSession.AppTitle, "Expired", "TrialStart", Today.AddDays(-40).ToString("yyyy-MM-dd"))
+        SecurityTests.SaveModule("Expired", 6, 40)
         m_server.Publish("ElnetoSoftwareEngine", "2.0.1")
         m_server.Publish("Expired", "1.1")
         Using tutis As New TutisSession
