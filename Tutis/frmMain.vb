@@ -74,7 +74,7 @@ Public Class frmMain
 
         ' The ready reply carries the window handle after the command, so handle 1234 gives
         ' "01234".
-        m_broadcast.SendToChannel("OutlookCommand", (m_commandReady.ToString() & Handle.ToString()))
+        m_broadcast.SendToChannel("OutlookCommand", m_commandReady & Handle.ToString())
 
         ' The form stays hidden until an upgrade check needs to show progress or ask the user.
         Visible = False
@@ -94,7 +94,7 @@ ErrorHandler:
         ' Dispose any earlier listener first so the channels are not registered twice and messages
         ' are not raised twice.
         If (m_listener IsNot Nothing) Then
-            DirectCast(m_listener, IDisposable).Dispose()
+            m_listener.Dispose()
             m_listener = Nothing
         End If
 
@@ -179,7 +179,7 @@ ErrorHandler:
             Case m_commandCheckForUpdatesShowProgress
                 CheckForUpgrades(data, True)
             Case m_commandReady
-                m_broadcast.SendToChannel("OutlookCommand", (m_commandReady.ToString() & Handle.ToString()))
+                m_broadcast.SendToChannel("OutlookCommand", m_commandReady & Handle.ToString())
             Case m_commandExit
                 ' Close alone would leave the application running, so Application.Exit follows.
                 Close()
@@ -245,7 +245,7 @@ ErrorHandler:
                     allowed = AllowedToRun(friendlyName, section, addInId)
                     If Not allowed Then
                         i = 18
-                        m_broadcast.SendToChannel("OutlookCommand", ((m_commandOutlookDisableOneModule & section)))
+                        m_broadcast.SendToChannel("OutlookCommand", m_commandOutlookDisableOneModule & section)
                     End If
                 End If
                 ' Lets queued window messages run between modules, which is why the timer needs
@@ -269,7 +269,7 @@ ErrorHandler:
         On Error GoTo ErrorHandler
 
         GiveFocusBack = False
-        m_broadcast.SendToChannel("OutlookCommand", (m_commandOutlookTakeFocusBack.ToString()))
+        m_broadcast.SendToChannel("OutlookCommand", m_commandOutlookTakeFocusBack)
 
         GiveFocusBack = True
     
@@ -430,7 +430,7 @@ ErrorHandler:
             d = AllowedToRun(t, section, addInId)
             ' Each licence file that fails the check disables its section on its own.
             If Not d Then
-                m_broadcast.SendToChannel("OutlookCommand", ((m_commandOutlookDisableOneModule & section)))
+                m_broadcast.SendToChannel("OutlookCommand", m_commandOutlookDisableOneModule & section)
             End If
         Next j
 
