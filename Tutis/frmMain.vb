@@ -48,14 +48,11 @@ Public Class frmMain
     Private Sub frmMain_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         On Error GoTo ErrorHandler
 
-        Dim s As String
         Dim t As String
 
         Cursor.Current = Cursors.WaitCursor
 
-        s = "ElnetoSoftware"
-        t = "ElnetoSoftware"
-        CYSUtil.YSUtil_Initialize(s, t)
+        CYSUtil.YSUtil_Initialize("ElnetoSoftware", "ElnetoSoftware")
 
         SharedGlobals.WriteToLog("Load", "Entering with " & Handle.ToString)
 
@@ -109,12 +106,10 @@ ErrorHandler:
         On Error GoTo ErrorHandler
 
         Dim s As String
-        Dim channelMessage As String
 
         ' Messages are only queued here; the timer does the work, so a long check never runs
         ' inside the receive event.
-        channelMessage = e.DataGram.Message
-        m_queue.Enqueue(channelMessage)
+        m_queue.Enqueue(e.DataGram.Message)
 
         Exit Sub
 
@@ -135,11 +130,7 @@ ErrorHandler:
 
             If (m_queue.Count > 0) Then
                 SharedGlobals.WriteToLog("TimerTick", "Processing message")
-
-                Dim channelMessage As String
-
-                channelMessage = m_queue.Dequeue
-                ProcessChannelMessage(channelMessage)
+                ProcessChannelMessage(m_queue.Dequeue)
             End If
 
             m_currentlyProcessing = False
@@ -526,17 +517,15 @@ ErrorHandler:
         upgradeAvailable = u.IsUpgradeAvailable(section, versionLatest, showProgress)
 
         i = 8
-        Dim names As String()
-        names = sections
         SharedGlobals.WriteToLog("CheckForUpgrades", "Names: " & myCommandData)
         ' The two increments inside the loop plus the loop's own step move three entries per pass.
         ' newVersion is read after the first increment, so it is the third item of the triple.
-        For next1 = 3 To names.Length - 1
+        For next1 = 3 To sections.Length - 1
             i = 10
-            section = names(next1)
-            friendlyName = names(next1 + 1)
+            section = sections(next1)
+            friendlyName = sections(next1 + 1)
             next1 = next1 + 1
-            newVersion = names(next1 + 1)
+            newVersion = sections(next1 + 1)
             addInId = GetSetting(CYSUtil.YSUtil_GetAppTitle(), section, "AddInId", 0)
             ' A missing value is read as the string "True", which converts to True.
             allowed = GetSetting(CYSUtil.YSUtil_GetAppTitle(), "ElnetoSoftware", section, "True")
