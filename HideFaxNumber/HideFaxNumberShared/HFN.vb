@@ -27,8 +27,7 @@ Partial Public Module HFN
             idx2 = InStr(tmp + 1, fullPropValues, "</", vbTextCompare)
             ' For example, "<Tag>7</Tag>" with name "Tag" gives idx1=1, tmp=5, idx2=7, so Mid(f,
             ' 6, 1) = "7".
-            Dim s1 As String = Mid(fullPropValues, tmp + 1, idx2 - (tmp + 1))
-            propValue = s1
+            propValue = Mid(fullPropValues, tmp + 1, idx2 - (tmp + 1))
 
         End If
 
@@ -46,8 +45,6 @@ Partial Public Module HFN
         Dim idx1 As Integer
         Dim idx2 As Integer
         Dim fullPropValues As String
-        Dim fullPropValuesX As String
-        Dim fullPropValuesY As String
         Dim s1 As String
 
         WriteProp = False
@@ -62,12 +59,10 @@ Partial Public Module HFN
             idx2 = InStr(tmp + 1, fullPropValues, "</", vbTextCompare)
             s1 = Mid(fullPropValues, tmp + 1, idx2 - (tmp + 1))
             ' Only the old value s1 inside this tag is swapped, even where it is empty.
-            fullPropValuesX = Left(fullPropValues, tmp) + userPropertyValue + Mid(fullPropValues, tmp + 1 + Len(s1))
-            fullPropValues = fullPropValuesX
+            fullPropValues = Left(fullPropValues, tmp) + userPropertyValue + Mid(fullPropValues, tmp + 1 + Len(s1))
         Else
             ' An absent name gets a new tag appended after whatever the field already holds.
-            fullPropValuesY = fullPropValues + "<" + userPropertyName + ">" + userPropertyValue + "</" + userPropertyName + ">"
-            fullPropValues = fullPropValuesY
+            fullPropValues = fullPropValues + "<" + userPropertyName + ">" + userPropertyValue + "</" + userPropertyName + ">"
 
         End If
 
