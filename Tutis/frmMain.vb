@@ -197,8 +197,8 @@ ErrorHandler:
         Dim names As String()
         Dim section As String
         Dim addInId As Integer
-        Dim next1 As Integer
-        Dim next2 As String
+        Dim index As Integer
+        Dim version As String
         Dim message As String
         Dim allowed As Boolean
 
@@ -209,19 +209,19 @@ ErrorHandler:
         i = 10
         data = commandData
         i = 12
-        ' The data is a "; " separated list of triples: section, friendly name, and a third value
-        ' that is read but not used here.
+        ' The data is a "; " separated list of triples: section, friendly name, and a version that
+        ' is read but not used here.
         names = data.Split(stringSeparators, StringSplitOptions.RemoveEmptyEntries)
         SharedGlobals.WriteToLog("Tick", "Names: " & data)
-        ' Changing next1 inside the loop, together with the loop's own step, moves three entries
+        ' Changing index inside the loop, together with the loop's own step, moves three entries
         ' at a time. A short final group makes the index go out of range, and the error handler
         ' stops the remaining checks.
-        For next1 = 0 To names.Length - 1
-            section = names(next1)
+        For index = 0 To names.Length - 1
+            section = names(index)
             ' The engine's own triple is skipped but still counts toward the step of three.
             If section <> "ElnetoSoftwareEngine" Then
-                friendlyName = names(next1 + 1)
-                next2 = names(next1 + 2)
+                friendlyName = names(index + 1)
+                version = names(index + 2)
 
                 ' GetSetting returns a string that is converted to an Integer here; a missing
                 ' AddInId gives 0.
@@ -244,8 +244,8 @@ ErrorHandler:
                 My.Application.DoEvents()
             End If
 
-            next1 = next1 + 2
-        Next next1
+            index = index + 2
+        Next index
 
         CheckForSecurity = True
         SharedGlobals.WriteToLog("Tick", "Leaving")
@@ -467,7 +467,7 @@ ErrorHandler:
         Dim addInId As Integer
         Dim allowed As Boolean
         Dim friendlyName As String
-        Dim next1 As Long
+        Dim index As Long
         Dim newVersion As String
         Dim section As String
         Dim message As String
@@ -520,12 +520,12 @@ ErrorHandler:
         SharedGlobals.WriteToLog("CheckForUpgrades", "Names: " & myCommandData)
         ' The two increments inside the loop plus the loop's own step move three entries per pass.
         ' newVersion is read after the first increment, so it is the third item of the triple.
-        For next1 = 3 To sections.Length - 1
+        For index = 3 To sections.Length - 1
             i = 10
-            section = sections(next1)
-            friendlyName = sections(next1 + 1)
-            next1 = next1 + 1
-            newVersion = sections(next1 + 1)
+            section = sections(index)
+            friendlyName = sections(index + 1)
+            index = index + 1
+            newVersion = sections(index + 1)
             addInId = GetSetting(CYSUtil.YSUtil_GetAppTitle(), section, "AddInId", 0)
             ' A missing value is read as the string "True", which converts to True.
             allowed = GetSetting(CYSUtil.YSUtil_GetAppTitle(), "ElnetoSoftware", section, "True")
@@ -581,8 +581,8 @@ ErrorHandler:
                 End If
             End If
 
-            next1 = next1 + 1
-        Next next1
+            index = index + 1
+        Next index
 
         i = 20
         If upgradeOk And showProgress Then
