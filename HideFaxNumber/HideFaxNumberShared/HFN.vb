@@ -22,12 +22,12 @@ Partial Public Module HFN
         idx1 = InStr(1, fullPropValues, "<" + userPropertyName + ">", vbTextCompare)
 
         If idx1 <> 0 Then
-            Dim tmp As Integer
-            tmp = InStr(idx1 + 1, fullPropValues, ">", vbTextCompare)
-            idx2 = InStr(tmp + 1, fullPropValues, "</", vbTextCompare)
-            ' For example, "<Tag>7</Tag>" with name "Tag" gives idx1=1, tmp=5, idx2=7, so Mid(f,
+            Dim tagEnd As Integer
+            tagEnd = InStr(idx1 + 1, fullPropValues, ">", vbTextCompare)
+            idx2 = InStr(tagEnd + 1, fullPropValues, "</", vbTextCompare)
+            ' For example, "<Tag>7</Tag>" with name "Tag" gives idx1=1, tagEnd=5, idx2=7, so Mid(f,
             ' 6, 1) = "7".
-            propValue = Mid(fullPropValues, tmp + 1, idx2 - (tmp + 1))
+            propValue = Mid(fullPropValues, tagEnd + 1, idx2 - (tagEnd + 1))
 
         End If
 
@@ -45,7 +45,7 @@ Partial Public Module HFN
         Dim idx1 As Integer
         Dim idx2 As Integer
         Dim fullPropValues As String
-        Dim s1 As String
+        Dim oldValue As String
 
         WriteProp = False
 
@@ -54,12 +54,12 @@ Partial Public Module HFN
         idx1 = InStr(1, fullPropValues, "<" + userPropertyName + ">", vbTextCompare)
 
         If idx1 <> 0 Then
-            Dim tmp As Integer
-            tmp = InStr(idx1 + 1, fullPropValues, ">", vbTextCompare)
-            idx2 = InStr(tmp + 1, fullPropValues, "</", vbTextCompare)
-            s1 = Mid(fullPropValues, tmp + 1, idx2 - (tmp + 1))
-            ' Only the old value s1 inside this tag is swapped, even where it is empty.
-            fullPropValues = Left(fullPropValues, tmp) + userPropertyValue + Mid(fullPropValues, tmp + 1 + Len(s1))
+            Dim tagEnd As Integer
+            tagEnd = InStr(idx1 + 1, fullPropValues, ">", vbTextCompare)
+            idx2 = InStr(tagEnd + 1, fullPropValues, "</", vbTextCompare)
+            oldValue = Mid(fullPropValues, tagEnd + 1, idx2 - (tagEnd + 1))
+            ' Only the old value inside this tag is swapped, even where it is empty.
+            fullPropValues = Left(fullPropValues, tagEnd) + userPropertyValue + Mid(fullPropValues, tagEnd + 1 + Len(oldValue))
         Else
             ' An absent name gets a new tag appended after whatever the field already holds.
             fullPropValues = fullPropValues + "<" + userPropertyName + ">" + userPropertyValue + "</" + userPropertyName + ">"
